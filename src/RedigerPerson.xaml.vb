@@ -1,0 +1,193 @@
+Imports IBM.Data.DB2.iSeries
+Imports System.Collections.ObjectModel
+''' <summary>
+''' Edit dialog for one muster employee. The caller must set MonstringsPerson before showing it,
+''' because that setter fills every field.
+''' </summary>
+Public Class RedigerPerson
+
+    Private _mp As MonstringsPerson
+    Private la As New ObservableCollection(Of Avdeling)
+
+    Private Sub HentAvdelinger()
+        Try
+            Conn.Open()
+        Catch ex As Exception
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
+
+        Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
+            ' Departments are type '02' rows with keys 900 to 999 that are not coded 'U', in key
+            ' order.
+            Dim sql As String = "select * from " & Lib_Tid & ".DTIX001 where xkodft <> 'U' and xtypft='02' and xkeyft >= 900 and xkeyft <= 999 order by xkeyft asc"
+            cmd.Connection = Conn
+            cmd.CommandText = sql
+            Dim dr As IBM.Data.DB2.iSeries.iDB2DataReader = cmd.ExecuteReader()
+            While dr.Read()
+                Dim a As New Avdeling
+                a.AvdelingsNr = dr("XKEYFT").ToString().Trim()
+                ' Only the first 24 characters of XTXTFT are kept as the department name.
+                a.AvdelingsNavn = dr("XTXTFT").ToString().Substring(0, 24).Trim()
+                la.Add(a)
+            End While
+            dr.Close()
+            dr = Nothing
+        End Using
+        Conn.Close()
+
+    End Sub
+    Public Property MonstringsPerson() As MonstringsPerson
+        Get
+            Return _mp
+        End Get
+        Set(ByVal value As MonstringsPerson)
+            _mp = value
+            ' The combo box is bound to the observable list before loading, so departments added
+            ' by HentAvdelinger appear without rebinding.
+            cbAvdelinger.ItemsSource = la
+            cbAvdelinger.DisplayMemberPath = "DisplayMember"
+            HentAvdelinger()
+
+            Me.Title = "Vedlikehold " & _mp.Navn.Trim()
+            tbPersonnr.Text = _mp.Fodselsnummer.Trim()
+            tbNavn.Text = _mp.Navn.Trim()
+            ' This runs after HentAvdelinger, so the list is already filled. If the connection
+            ' failed, the list is empty and nothing is selected.
+            For Each f As Avdeling In cbAvdelinger.Items
+                ' The comparison is an exact string match against the trimmed department number.
+                If f.AvdelingsNr = _mp.Avdeling Then
+                    cbAvdelinger.SelectedItem = f
+                End If
+            Next
+        End Set
+    End Property
+
+    Private Sub Button1_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button1.Click
+        Dim avd As Avdeling = cbAvdelinger.SelectedItem
+        ' Department used when none is selected or the selected number is blank.
+        Dim avdnrDB As String = "901"
+        If avd Is Nothing OrElse avd.AvdelingsNr.Trim() = "" Then
+        Else
+            avdnrDB = avd.AvdelingsNr
+        End If
+
+        Try
+            Conn.Open()
+        Catch ex As Exception
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
+
+        ' The connection is already open here, so every validation exit must close it.
+        If tbNavn.Text.Trim() = "" Then
+            MsgBox("Du må skrive et navn.", MsgBoxStyle.Exclamation, "Navn mangler")
+            Conn.Close()
+            Exit Sub
+        End If
+        If tbPersonnr.Text.Trim() = "" Then
+            ' An empty personal number is saved as "0", which also passes the numeric check below.
+            tbPersonnr.Text = "0"
+        End If
+        If Not IsNumeric(tbPersonnr.Text.Trim()) Then
+            MsgBox("Personnummer må være numerisk.", MsgBoxStyle.Exclamation, "Feil i personnr.")
+            Conn.Close()
+            Exit Sub
+        End If
+
+        Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
+            cmd.Connection = Conn
+            cmd.CommandText = "update " & Lib_Tid & ".DTIA001 set anvnft=?, aavdft=?, apnrft=? where aansft=" & Me.MonstringsPerson.MonstreAnsattnr
+            cmd.Parameters.AddWithValue("anvnft", tbNavn.Text)
+            cmd.Parameters.AddWithValue("aavdft", avdnrDB)
+            cmd.Parameters.AddWithValue("apnrft", tbPersonnr.Text)
+            cmd.ExecuteNonQuery()
+            ' Placeholders are positional, so the first statement's parameters must be cleared
+            ' before the second statement is bound.
+            cmd.Parameters.Clear()
+            cmd.CommandText = "update " & Lib_Tid & ".DTIO001 set onvnft=? where oaonft=?"
+            cmd.Parameters.AddWithValue("onvnft", tbNavn.Text)
+            cmd.Parameters.AddWithValue("oaonft", Me.MonstringsPerson.MonstreOrdrenr)
+            cmd.ExecuteNonQuery()
+            ' The in-memory person changes only after both updates have run without an exception.
+            Me.MonstringsPerson.Navn = tbNavn.Text
+            Me.MonstringsPerson.Fodselsnummer = tbPersonnr.Text
+        End Using
+        Conn.Close()
+        ' Setting DialogResult closes the dialog and reports the change to the caller.
+        Me.DialogResult = True
+    End Sub
+
+    Private Sub Button3_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button3.Click
+        Me.DialogResult = False
+    End Sub
+
+    Private Sub Button2_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button2.Click
+
+
+        Try
+            Conn.Open()
+        Catch ex As Exception
+            MsgBox("Feil ved tilkobling til server. Sletting kan ikke utføres.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
+
+        ' The connection was opened before asking for confirmation, so answering No must close it.
+        If MsgBox("Er du sikker på at du vil slette denne ansatte fra mønstring?", MsgBoxStyle.YesNo, "Slette ansatt") = MsgBoxResult.No Then
+            Conn.Close()
+            Exit Sub
+        End If
+
+        Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
+            cmd.Connection = Conn
+            cmd.CommandText = "call dP_Autos.dtp2401r(?,?,?,?,?,?,?,?,?)"
+            Dim ap1 As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
+            ap1.Direction = ParameterDirection.InputOutput
+            ap1.Value = Me.MonstringsPerson.MonstreAnsattnr
+            Dim ap2 As New iDB2Parameter("navn", iDB2DbType.iDB2Char)
+            ap2.Direction = ParameterDirection.InputOutput
+            ap2.Value = ""
+            Dim ap3 As New iDB2Parameter("avdeling", iDB2DbType.iDB2Char)
+            ap3.Direction = ParameterDirection.InputOutput
+            ap3.Value = ""
+            Dim ap4 As New iDB2Parameter("statuskode", iDB2DbType.iDB2Char)
+            ap4.Direction = ParameterDirection.InputOutput
+            ap4.Value = ""
+            Dim ap5 As New iDB2Parameter("monansnr", iDB2DbType.iDB2Char)
+            ap5.Direction = ParameterDirection.InputOutput
+            ap5.Value = ""
+            Dim ap6 As New iDB2Parameter("mononr", iDB2DbType.iDB2Char)
+            ap6.Direction = ParameterDirection.InputOutput
+            ap6.Value = ""
+            Dim ap7 As New iDB2Parameter("monjt", iDB2DbType.iDB2Char)
+            ap7.Direction = ParameterDirection.InputOutput
+            ap7.Value = ""
+            Dim ap8 As New iDB2Parameter("monpnr", iDB2DbType.iDB2Char)
+            ap8.Direction = ParameterDirection.InputOutput
+            ap8.Value = ""
+            Dim ap9 As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
+            ap9.Direction = ParameterDirection.InputOutput
+            ap9.Value = "23"
+            ' The procedure binds by position, so the order of these Add calls must match its nine
+            ' parameters.
+            With cmd.Parameters
+                .Add(ap1)
+                .Add(ap2)
+                .Add(ap3)
+                .Add(ap4)
+                .Add(ap5)
+                .Add(ap6)
+                .Add(ap7)
+                .Add(ap8)
+                .Add(ap9)
+            End With
+            cmd.ExecuteNonQuery()
+        End Using
+        Conn.Close()
+        Me.DialogResult = True
+    End Sub
+
+    Private Sub Window_Loaded(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+
+    End Sub
+End Class
