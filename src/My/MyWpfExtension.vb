@@ -75,7 +75,6 @@ Namespace My
         ''' Groups every class derived from System.Windows.Window into MyWindows. The two method
         ''' names given here must match Create__Instance__ and Dispose__Instance__ below.
         ''' </summary>
-        <Global.Microsoft.VisualBasic.MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never)> _
         Friend NotInheritable Class MyWindows
 
