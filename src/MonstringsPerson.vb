@@ -15,7 +15,7 @@ Public Class MonstringsPerson
     Private _monstreOrdrenr As String
     Private _monstreAnsattnr As String
     Private _monstreJobbtype As String
-    Private _mpGuiElement As MpSelectOption
+    Private _mpGuiElement As Person
     ''' <summary>
     ''' These hold WPF controls, which may only be touched from the thread that created them.
     ''' </summary>
@@ -55,11 +55,11 @@ Public Class MonstringsPerson
         End Set
     End Property
 
-    Public Property MpGuiElement As MpSelectOption
+    Public Property MpGuiElement As Person
         Get
             Return _mpGuiElement
         End Get
-        Set(value As MpSelectOption)
+        Set(value As Person)
             _mpGuiElement = value
         End Set
     End Property

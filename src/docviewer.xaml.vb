@@ -1,0 +1,3 @@
+Public Class docviewer
+
+End Class
