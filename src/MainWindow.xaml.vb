@@ -122,6 +122,10 @@ Public Class MainWindow
         Me.Content = Monstring
     End Sub
 
+    Private Sub AnsatteClicked() Handles StartPage.AnsatteClicked
+        Me.Content = Ansatte
+    End Sub
+
     Private Sub SettingsClicked() Handles StartPage.SettingsClicked
         Me.Content = Settings
     End Sub

@@ -4,7 +4,24 @@ Imports System.Windows.Controls
 ''' </summary>
 Public Class Person
 
-    Public Sub AddPerson(ByVal mp As MonstringsPerson)
+    Private _mp As MonstringsPerson
 
+    ''' <summary>
+    ''' Raised by the Inn and Ut buttons with this control's person, "inn" or "ut".
+    ''' </summary>
+    Public Event Stempling(ByVal mp As MonstringsPerson, ByVal innEllerUt As String)
+
+    Public Sub AddPerson(ByVal mp As MonstringsPerson)
+        _mp = mp
+        NavnLbl.Content = mp.Navn
+        StatusLbl.Content = mp.Status
+    End Sub
+
+    Private Sub btnInn_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnInn.Click
+        RaiseEvent Stempling(_mp, "inn")
+    End Sub
+
+    Private Sub btnUt_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnUt.Click
+        RaiseEvent Stempling(_mp, "ut")
     End Sub
 End Class
