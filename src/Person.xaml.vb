@@ -13,8 +13,8 @@ Public Class Person
 
     Public Sub AddPerson(ByVal mp As MonstringsPerson)
         _mp = mp
-        NavnLbl.Content = mp.Navn
-        StatusLbl.Content = mp.Status
+        NavnLbl.Content = mp.Navn.Trim
+        StatusLbl.Content = mp.Status.Trim
     End Sub
 
     Private Sub btnInn_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnInn.Click
