@@ -10,7 +10,13 @@ export PGOPTIONS=--client-min-messages=warning
 
 read -r version cluster _ < <(pg_lsclusters --no-header)
 pg_ctlcluster "$version" "$cluster" status >/dev/null || pg_ctlcluster "$version" "$cluster" start
-until pg_isready -q -h localhost; do sleep 1; done
+if ! timeout 30 bash -c 'until pg_isready -q -h localhost; do sleep 1; done'; then
+  # A server left from an earlier run that no longer answers: end it and start afresh.
+  pkill -KILL -u postgres -x postgres || true
+  timeout 30 bash -c 'while pgrep -u postgres -x postgres >/dev/null; do sleep 1; done' || true
+  pg_ctlcluster "$version" "$cluster" start
+  timeout 60 bash -c 'until pg_isready -q -h localhost; do sleep 1; done'
+fi
 
 su postgres -c "psql -q -v ON_ERROR_STOP=1" <<SQL
 select 'create role "$user" login' where not exists (select from pg_roles where rolname = '$user') \gexec
