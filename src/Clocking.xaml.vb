@@ -75,9 +75,13 @@ Partial Public Class Clocking
                 kode.Value = verdier(i)
                 myCmd.Parameters.Add(kode)
             Next
-            myCmd.ExecuteNonQuery()
-            ' The last parameter, kode, comes back holding the result code.
-            svar = kode.Value.ToString.Trim
+            Try
+                myCmd.ExecuteNonQuery()
+                ' The last parameter, kode, comes back holding the result code.
+                svar = kode.Value.ToString.Trim
+            Catch ex As Exception
+                svar = "99"
+            End Try
         End Using
         Connection.Conn.Close()
 

@@ -36,8 +36,8 @@ Partial Public Class Kollektiv
     End Sub
 
     ''' <summary>
-    ''' Returns "e" when the connection will not open, otherwise the result code the procedure
-    ''' writes into kode.
+    ''' Returns "e" when the connection will not open, "99" when the call fails, otherwise the
+    ''' result code the procedure writes into kode.
     ''' </summary>
     Private Function KollektivStempling(ByVal innEllerUt As String) As String
 
@@ -57,11 +57,11 @@ Partial Public Class Kollektiv
             kollektivCmd.CommandText = "call dP_Autos.dtp285cl(?,?,?,?,?)"
             kollektivCmd.Connection = Connection.Conn
 
-            Dim fraMek = New iDB2Parameter("framek", iDB2DbType.iDB2Integer)
+            Dim fraMek = New iDB2Parameter("framek", iDB2DbType.iDB2Char)
             fraMek.Direction = ParameterDirection.InputOutput
             fraMek.Value = ""
 
-            Dim tilMek = New iDB2Parameter("tilmek", iDB2DbType.iDB2Integer)
+            Dim tilMek = New iDB2Parameter("tilmek", iDB2DbType.iDB2Char)
             tilMek.Direction = ParameterDirection.InputOutput
             tilMek.Value = ""
 
@@ -76,7 +76,7 @@ Partial Public Class Kollektiv
             tilAvd.Direction = ParameterDirection.InputOutput
             tilAvd.Value = "999"
 
-            Dim kode = New iDB2Parameter("kode", iDB2DbType.iDB2Integer)
+            Dim kode = New iDB2Parameter("kode", iDB2DbType.iDB2Char)
             kode.Direction = ParameterDirection.InputOutput
 
             ' Any value other than "inn" sends code 26, the clock-out code.
@@ -97,10 +97,14 @@ Partial Public Class Kollektiv
             End With
 
 
-            kollektivCmd.ExecuteNonQuery()
-            ' kode is InputOutput, so after the call it holds the procedure's result rather than
-            ' 25 or 26.
-            retur = kode.Value.ToString.Trim
+            Try
+                kollektivCmd.ExecuteNonQuery()
+                ' kode is InputOutput, so after the call it holds the procedure's result rather
+                ' than 25 or 26.
+                retur = kode.Value.ToString.Trim
+            Catch ex As Exception
+                retur = "99"
+            End Try
 
         End Using
 
