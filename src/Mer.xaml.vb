@@ -22,27 +22,33 @@ Public Class Mer
             Exit Sub
         End Try
 
-        Using comm As New iDB2Command
-            Dim dr As iDB2DataReader
-            ' Uses the same filter as SuggestNewAvdelingsNr, so the listed departments and the
-            ' suggested next number agree.
-            Dim query As String = "select * from " + Lib_Tid + ".DTIX001 where xkodft <> 'U' and xtypft='02' and xkeyft >= 900 and xkeyft <= 999 order by xkeyft asc"
+        Try
+            Using comm As New iDB2Command
+                Dim dr As iDB2DataReader
+                ' Uses the same filter as SuggestNewAvdelingsNr, so the listed departments and the
+                ' suggested next number agree.
+                Dim query As String = "select * from " + Lib_Tid + ".DTIX001 where xkodft <> 'U' and xtypft='02' and xkeyft >= 900 and xkeyft <= 999 order by xkeyft asc"
 
-            comm.Connection = Conn
-            comm.CommandText = query
-            dr = comm.ExecuteReader()
+                comm.Connection = Conn
+                comm.CommandText = query
+                dr = comm.ExecuteReader()
 
-            Do While dr.Read()
-                Dim a As New Avdeling
-                a.AvdelingsNr = dr.Item("XKEYFT").ToString.Trim
-                ' Only the first 24 characters of XTXTFT are taken as the name, so the value must
-                ' be at least 24 characters long for Substring to succeed.
-                a.AvdelingsNavn = dr.Item("XTXTFT").ToString.Substring(0, 24).Trim
-                la.Add(a)
-            Loop
-            dr.Close()
-            dr = Nothing
-        End Using
+                Do While dr.Read()
+                    Dim a As New Avdeling
+                    a.AvdelingsNr = dr.Item("XKEYFT").ToString.Trim
+                    ' Only the first 24 characters of XTXTFT are taken as the name, so the value must
+                    ' be at least 24 characters long for Substring to succeed.
+                    a.AvdelingsNavn = dr.Item("XTXTFT").ToString.Substring(0, 24).Trim
+                    la.Add(a)
+                Loop
+                dr.Close()
+                dr = Nothing
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
         Conn.Close()
     End Sub
 
@@ -54,33 +60,39 @@ Public Class Mer
             Exit Sub
         End Try
 
-        Using comm As New iDB2Command
-            Dim dr As iDB2DataReader
-            Dim query As String = "select * from " + Lib_Tid + ".DTIV001"
+        Try
+            Using comm As New iDB2Command
+                Dim dr As iDB2DataReader
+                Dim query As String = "select * from " + Lib_Tid + ".DTIV001"
 
-            comm.Connection = Conn
-            comm.CommandText = query
-            dr = comm.ExecuteReader()
+                comm.Connection = Conn
+                comm.CommandText = query
+                dr = comm.ExecuteReader()
 
-            Do While dr.Read()
-                Dim p As New Arbeidsperiode
-                p.Key = dr.Item("vkeyft").ToString.Trim
-                p.Tittel = dr.Item("vtxtft").ToString.Trim
-                Dim fklft As String = dr.Item("vfklft").ToString.Trim
-                Dim tklft As String = dr.Item("vtklft").ToString.Trim
-                ' The implicit String-to-Date conversion parses the "HH:mm" text stored by
-                ' NyArbeidsperiode. Only Hour and Minute are used, and the date part is ignored.
-                Dim fra As Date = fklft
-                Dim til As Date = tklft
-                p.FraTime = fra.Hour
-                p.FraMinutt = fra.Minute
-                p.TilTime = til.Hour
-                p.TilMinutt = til.Minute
-                lp.Add(p)
-            Loop
-            dr.Close()
-            dr = Nothing
-        End Using
+                Do While dr.Read()
+                    Dim p As New Arbeidsperiode
+                    p.Key = dr.Item("vkeyft").ToString.Trim
+                    p.Tittel = dr.Item("vtxtft").ToString.Trim
+                    Dim fklft As String = dr.Item("vfklft").ToString.Trim
+                    Dim tklft As String = dr.Item("vtklft").ToString.Trim
+                    ' The implicit String-to-Date conversion parses the "HH:mm" text stored by
+                    ' NyArbeidsperiode. Only Hour and Minute are used, and the date part is ignored.
+                    Dim fra As Date = fklft
+                    Dim til As Date = tklft
+                    p.FraTime = fra.Hour
+                    p.FraMinutt = fra.Minute
+                    p.TilTime = til.Hour
+                    p.TilMinutt = til.Minute
+                    lp.Add(p)
+                Loop
+                dr.Close()
+                dr = Nothing
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
         Conn.Close()
     End Sub
 
@@ -133,51 +145,57 @@ Public Class Mer
             Return ""
         End Try
 
-        Using comm As New iDB2Command
-            comm.Connection = Conn
-            ' The same program serves both adding and deleting departments. The third parameter
-            ' goes in as "22" here and "23" in SlettAvdeling, and it comes back holding the result
-            ' code.
-            comm.CommandText = "call dP_Autos.dtp2681r(?,?,?)"
+        Try
+            Using comm As New iDB2Command
+                comm.Connection = Conn
+                ' The same program serves both adding and deleting departments. The third parameter
+                ' goes in as "22" here and "23" in SlettAvdeling, and it comes back holding the result
+                ' code.
+                comm.CommandText = "call dP_Autos.dtp2681r(?,?,?)"
 
-            Dim par1 As New iDB2Parameter("avdnr", iDB2DbType.iDB2Char)
-            par1.Direction = ParameterDirection.InputOutput
-            par1.Value = avdelingsnr
+                Dim par1 As New iDB2Parameter("avdnr", iDB2DbType.iDB2Char)
+                par1.Direction = ParameterDirection.InputOutput
+                par1.Value = avdelingsnr
 
-            Dim par2 As New iDB2Parameter("avdnavn", iDB2DbType.iDB2Char)
-            par2.Direction = ParameterDirection.InputOutput
-            par2.Value = avdelingsnavn
+                Dim par2 As New iDB2Parameter("avdnavn", iDB2DbType.iDB2Char)
+                par2.Direction = ParameterDirection.InputOutput
+                par2.Value = avdelingsnavn
 
-            Dim par3 As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
-            par3.Direction = ParameterDirection.InputOutput
-            par3.Value = "22"
+                Dim par3 As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
+                par3.Direction = ParameterDirection.InputOutput
+                par3.Value = "22"
 
-            With comm.Parameters
-                .Add(par1)
-                .Add(par2)
-                .Add(par3)
-            End With
-            comm.ExecuteNonQuery()
-            ' iDB2Char values are fixed-length, so the code is trimmed before it is compared with
-            ' two-character literals.
-            Dim returverdi As String = par3.Value.ToString.Trim
+                With comm.Parameters
+                    .Add(par1)
+                    .Add(par2)
+                    .Add(par3)
+                End With
+                comm.ExecuteNonQuery()
+                ' iDB2Char values are fixed-length, so the code is trimmed before it is compared with
+                ' two-character literals.
+                Dim returverdi As String = par3.Value.ToString.Trim
 
-            If returverdi = "00" Then
-                ' On "00" the number returned in avdnr is used, not the one typed in. Any code
-                ' other than 00, 50, 61 or 62 yields "" with no message.
-                NyAvdeling = par1.Value.ToString.Trim
-            ElseIf returverdi = "50" Then
-                NyAvdeling = ""
-                MsgBox("Avdelingsnr. er allerede i bruk", MsgBoxStyle.Information, "Feil i avdelingsnr.")
-            ElseIf returverdi = "61" Then
-                NyAvdeling = ""
-                MsgBox("Feil i avdelingsnr.", MsgBoxStyle.Information, "Feil i avdelingsnr.")
-            ElseIf returverdi = "62" Then
-                NyAvdeling = ""
-                MsgBox("Feil i avdelingstekst", MsgBoxStyle.Information, "Feil i tekst")
-            End If
+                If returverdi = "00" Then
+                    ' On "00" the number returned in avdnr is used, not the one typed in. Any code
+                    ' other than 00, 50, 61 or 62 yields "" with no message.
+                    NyAvdeling = par1.Value.ToString.Trim
+                ElseIf returverdi = "50" Then
+                    NyAvdeling = ""
+                    MsgBox("Avdelingsnr. er allerede i bruk", MsgBoxStyle.Information, "Feil i avdelingsnr.")
+                ElseIf returverdi = "61" Then
+                    NyAvdeling = ""
+                    MsgBox("Feil i avdelingsnr.", MsgBoxStyle.Information, "Feil i avdelingsnr.")
+                ElseIf returverdi = "62" Then
+                    NyAvdeling = ""
+                    MsgBox("Feil i avdelingstekst", MsgBoxStyle.Information, "Feil i tekst")
+                End If
 
-        End Using
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Return ""
+        End Try
 
         Conn.Close()
     End Function
@@ -197,21 +215,27 @@ Public Class Mer
             Return ""
         End Try
 
-        Using comm As New iDB2Command
-            Dim dr As iDB2DataReader
+        Try
+            Using comm As New iDB2Command
+                Dim dr As iDB2DataReader
 
-            comm.Connection = Conn
-            comm.CommandText = "select xkodft,xtypft,xkeyft from " + Lib_Tid + ".dtix001 where " + _
-                               "xkodft <> 'U' and xtypft='02' and xkeyft >= 900 and xkeyft <= 999 " + _
-                               "order by xkeyft asc"
-            dr = comm.ExecuteReader()
+                comm.Connection = Conn
+                comm.CommandText = "select xkodft,xtypft,xkeyft from " + Lib_Tid + ".dtix001 where " + _
+                                   "xkodft <> 'U' and xtypft='02' and xkeyft >= 900 and xkeyft <= 999 " + _
+                                   "order by xkeyft asc"
+                dr = comm.ExecuteReader()
 
-            Do While dr.Read()
-                SuggestNewAvdelingsNr = dr.Item("xkeyft").ToString.Trim
-            Loop
-            dr.Close()
-            dr = Nothing
-        End Using
+                Do While dr.Read()
+                    SuggestNewAvdelingsNr = dr.Item("xkeyft").ToString.Trim
+                Loop
+                dr.Close()
+                dr = Nothing
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Return ""
+        End Try
 
         Conn.Close()
         Dim res As Integer = SuggestNewAvdelingsNr
@@ -223,9 +247,11 @@ Public Class Mer
     End Function
 
     Private Sub BtnLeggTilPeriode_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles BtnLeggTilPeriode.Click
-        If NyArbeidsperiode() Then
-            ' Key stays unset on this item, because only HentPerioder fills it from vkeyft.
+        Dim nyKey As String = ""
+        If NyArbeidsperiode(nyKey) Then
+            ' Key is the one the insert used, so the new row can be edited or deleted at once.
             Dim p As New Arbeidsperiode
+            p.Key = nyKey
             p.Tittel = TbPeriodetittel.Text
             p.FraTime = tbFraTime.Text
             p.FraMinutt = TbFraMinutt.Text
@@ -244,7 +270,7 @@ Public Class Mer
         End If
     End Sub
 
-    Private Function NyArbeidsperiode() As Boolean
+    Private Function NyArbeidsperiode(ByRef nyKey As String) As Boolean
         If TbPeriodetittel.Text.Trim = "" Then
             MsgBox("Tittel mangler", MsgBoxStyle.Exclamation, "Feil")
             Return False
@@ -306,7 +332,7 @@ Public Class Mer
 
         ' Must run before Conn.Open below, because SuggestNewPeriodeKey opens and closes the same
         ' shared Conn itself.
-        Dim nyKey As String = SuggestNewPeriodeKey()
+        nyKey = SuggestNewPeriodeKey()
         Try
             Conn.Open()
         Catch ex As Exception
@@ -314,19 +340,25 @@ Public Class Mer
             Return False
         End Try
 
-        Using comm As New iDB2Command
-            comm.Connection = Conn
-            comm.CommandText = _
-                "insert into " + Lib_Tid + ".dtiv001 " + _
-                "(vkeyft,vtxtft,vfklft,vtklft) " + _
-                "values " + _
-                "(@vkeyft,@vtxtft,@vfklft,@vtklft)"
-            comm.Parameters.AddWithValue("@vkeyft", nyKey)
-            comm.Parameters.AddWithValue("@vtxtft", TbPeriodetittel.Text)
-            comm.Parameters.AddWithValue("@vfklft", fklft)
-            comm.Parameters.AddWithValue("@vtklft", tklft)
-            comm.ExecuteNonQuery()
-        End Using
+        Try
+            Using comm As New iDB2Command
+                comm.Connection = Conn
+                comm.CommandText = _
+                    "insert into " + Lib_Tid + ".dtiv001 " + _
+                    "(vkeyft,vtxtft,vfklft,vtklft) " + _
+                    "values " + _
+                    "(@vkeyft,@vtxtft,@vfklft,@vtklft)"
+                comm.Parameters.AddWithValue("@vkeyft", nyKey)
+                comm.Parameters.AddWithValue("@vtxtft", TbPeriodetittel.Text)
+                comm.Parameters.AddWithValue("@vfklft", fklft)
+                comm.Parameters.AddWithValue("@vtklft", tklft)
+                comm.ExecuteNonQuery()
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Return False
+        End Try
 
         Conn.Close()
 
@@ -344,19 +376,25 @@ Public Class Mer
             Return ""
         End Try
 
-        Using comm As New iDB2Command
-            Dim dr As iDB2DataReader
-            comm.Connection = Conn
-            comm.CommandText = "select vkeyft from " + Lib_Tid + ".dtiv001 order by vkeyft asc"
-            dr = comm.ExecuteReader()
+        Try
+            Using comm As New iDB2Command
+                Dim dr As iDB2DataReader
+                comm.Connection = Conn
+                comm.CommandText = "select vkeyft from " + Lib_Tid + ".dtiv001 order by vkeyft asc"
+                dr = comm.ExecuteReader()
 
-            Do While dr.Read()
-                SuggestNewPeriodeKey = dr.Item("vkeyft").ToString.Trim
-            Loop
+                Do While dr.Read()
+                    SuggestNewPeriodeKey = dr.Item("vkeyft").ToString.Trim
+                Loop
 
-            dr.Close()
-            dr = Nothing
-        End Using
+                dr.Close()
+                dr = Nothing
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Return ""
+        End Try
 
         Conn.Close()
         Dim res As Integer = SuggestNewPeriodeKey
@@ -369,7 +407,7 @@ Public Class Mer
         If selected Is Nothing Then Exit Sub
         ' With YesNoCancel, only Yes deletes; No and Cancel both leave the department.
         If MsgBox("Vil du slette avdeling " + selected.AvdelingsNavn + "?", MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then
-            SlettAvdeling(selected)
+            If Not SlettAvdeling(selected) Then Exit Sub
             la.Remove(selected)
             ' The deleted department may have been the highest number, so the suggestion is
             ' recomputed.
@@ -377,69 +415,83 @@ Public Class Mer
         End If
     End Sub
 
-    Private Sub SlettAvdeling(avd As Avdeling)
+    Private Function SlettAvdeling(avd As Avdeling) As Boolean
         Try
             Conn.Open()
         Catch ex As Exception
             MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
-            Exit Sub
+            Return False
         End Try
 
-        Using comm As New iDB2Command
-            comm.Connection = Conn
-            comm.CommandText = "call dP_Autos.dtp2681r(?,?,?)"
+        Try
+            Using comm As New iDB2Command
+                comm.Connection = Conn
+                comm.CommandText = "call dP_Autos.dtp2681r(?,?,?)"
 
-            Dim par1 As New iDB2Parameter("avdnr", iDB2DbType.iDB2Char)
-            par1.Direction = ParameterDirection.InputOutput
-            par1.Value = avd.AvdelingsNr
+                Dim par1 As New iDB2Parameter("avdnr", iDB2DbType.iDB2Char)
+                par1.Direction = ParameterDirection.InputOutput
+                par1.Value = avd.AvdelingsNr
 
-            Dim par2 As New iDB2Parameter("avdnavn", iDB2DbType.iDB2Char)
-            par2.Direction = ParameterDirection.InputOutput
-            par2.Value = avd.AvdelingsNavn
+                Dim par2 As New iDB2Parameter("avdnavn", iDB2DbType.iDB2Char)
+                par2.Direction = ParameterDirection.InputOutput
+                par2.Value = avd.AvdelingsNavn
 
-            Dim par3 As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
-            par3.Direction = ParameterDirection.InputOutput
-            par3.Value = "23"
+                Dim par3 As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
+                par3.Direction = ParameterDirection.InputOutput
+                par3.Value = "23"
 
-            With comm.Parameters
-                .Add(par1)
-                .Add(par2)
-                .Add(par3)
-            End With
-            comm.ExecuteNonQuery()
-
-        End Using
+                With comm.Parameters
+                    .Add(par1)
+                    .Add(par2)
+                    .Add(par3)
+                End With
+                comm.ExecuteNonQuery()
+                ' The department is removed only when the result code comes back "00".
+                SlettAvdeling = par3.Value.ToString.Trim = "00"
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Return False
+        End Try
 
         Conn.Close()
-    End Sub
+    End Function
 
     Private Sub Button2_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button2.Click
         Dim selected As Arbeidsperiode = DgPerioder.SelectedItem
         If selected Is Nothing Then Exit Sub
         If MsgBox("Vil du slette periode " + selected.Tittel + "?", MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then
-            SlettPeriod(selected)
+            If Not SlettPeriod(selected) Then Exit Sub
             lp.Remove(selected)
         End If
     End Sub
 
-    Private Sub SlettPeriod(per As Arbeidsperiode)
+    Private Function SlettPeriod(per As Arbeidsperiode) As Boolean
         Try
             Conn.Open()
         Catch ex As Exception
             MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
-            Exit Sub
+            Return False
         End Try
 
-        Using comm As New iDB2Command
-            comm.Connection = Conn
-            ' Rows are matched by Key, which only rows loaded by HentPerioder carry.
-            comm.CommandText = "delete from " + Lib_Tid + ".dtiv001 where vkeyft=@vkeyft"
-            comm.Parameters.AddWithValue("@vkeyft", per.Key)
-            comm.ExecuteNonQuery()
-        End Using
+        Try
+            Using comm As New iDB2Command
+                comm.Connection = Conn
+                ' Rows are matched by Key, which HentPerioder and BtnLeggTilPeriode_Click set.
+                comm.CommandText = "delete from " + Lib_Tid + ".dtiv001 where vkeyft=@vkeyft"
+                comm.Parameters.AddWithValue("@vkeyft", per.Key)
+                comm.ExecuteNonQuery()
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Return False
+        End Try
 
         Conn.Close()
-    End Sub
+        Return True
+    End Function
 
     Private Sub DgAvdelinger_MouseDoubleClick(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles DgAvdelinger.MouseDoubleClick
         Dim avd As Avdeling
