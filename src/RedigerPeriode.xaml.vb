@@ -71,27 +71,33 @@ Public Class RedigerPeriode
             Return False
         End Try
 
-        Using sCommand As New iDB2Command
-            sCommand.Connection = Conn
-            ' Only the library name is joined into the SQL. All field values are passed as
-            ' parameters.
-            sCommand.CommandText = "update " & Lib_Tid & ".dtiv001 set vtxtft=?, vfklft=?, vtklft=? where vkeyft=?"
-            Dim tittel As New iDB2Parameter("vtxtft", iDB2DbType.iDB2VarChar)
-            tittel.Value = TbPeriodeTittel.Text
-            Dim fra As New iDB2Parameter("vfklft", iDB2DbType.iDB2VarChar)
-            fra.Value = fraKlokkeslett
-            Dim til As New iDB2Parameter("vtklft", iDB2DbType.iDB2VarChar)
-            til.Value = tilKlokkeslett
-            Dim key As New iDB2Parameter("vkeyft", iDB2DbType.iDB2VarChar)
-            key.Value = Periode.Key
-            With sCommand.Parameters
-                .Add(tittel)
-                .Add(fra)
-                .Add(til)
-                .Add(key)
-            End With
-            sCommand.ExecuteNonQuery()
-        End Using
+        Try
+            Using sCommand As New iDB2Command
+                sCommand.Connection = Conn
+                ' Only the library name is joined into the SQL. All field values are passed as
+                ' parameters.
+                sCommand.CommandText = "update " & Lib_Tid & ".dtiv001 set vtxtft=?, vfklft=?, vtklft=? where vkeyft=?"
+                Dim tittel As New iDB2Parameter("vtxtft", iDB2DbType.iDB2VarChar)
+                tittel.Value = TbPeriodeTittel.Text
+                Dim fra As New iDB2Parameter("vfklft", iDB2DbType.iDB2VarChar)
+                fra.Value = fraKlokkeslett
+                Dim til As New iDB2Parameter("vtklft", iDB2DbType.iDB2VarChar)
+                til.Value = tilKlokkeslett
+                Dim key As New iDB2Parameter("vkeyft", iDB2DbType.iDB2VarChar)
+                key.Value = Periode.Key
+                With sCommand.Parameters
+                    .Add(tittel)
+                    .Add(fra)
+                    .Add(til)
+                    .Add(key)
+                End With
+                sCommand.ExecuteNonQuery()
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Return False
+        End Try
 
         ' The in-memory period is changed only after the update has run, so the caller sees the
         ' saved values.

@@ -17,23 +17,29 @@ Public Class RedigerPerson
             Exit Sub
         End Try
 
-        Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
-            ' Departments are type '02' rows with keys 900 to 999 that are not coded 'U', in key
-            ' order.
-            Dim sql As String = "select * from " & Lib_Tid & ".DTIX001 where xkodft <> 'U' and xtypft='02' and xkeyft >= 900 and xkeyft <= 999 order by xkeyft asc"
-            cmd.Connection = Conn
-            cmd.CommandText = sql
-            Dim dr As IBM.Data.DB2.iSeries.iDB2DataReader = cmd.ExecuteReader()
-            While dr.Read()
-                Dim a As New Avdeling
-                a.AvdelingsNr = dr("XKEYFT").ToString().Trim()
-                ' Only the first 24 characters of XTXTFT are kept as the department name.
-                a.AvdelingsNavn = dr("XTXTFT").ToString().Substring(0, 24).Trim()
-                la.Add(a)
-            End While
-            dr.Close()
-            dr = Nothing
-        End Using
+        Try
+            Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
+                ' Departments are type '02' rows with keys 900 to 999 that are not coded 'U', in key
+                ' order.
+                Dim sql As String = "select * from " & Lib_Tid & ".DTIX001 where xkodft <> 'U' and xtypft='02' and xkeyft >= 900 and xkeyft <= 999 order by xkeyft asc"
+                cmd.Connection = Conn
+                cmd.CommandText = sql
+                Dim dr As IBM.Data.DB2.iSeries.iDB2DataReader = cmd.ExecuteReader()
+                While dr.Read()
+                    Dim a As New Avdeling
+                    a.AvdelingsNr = dr("XKEYFT").ToString().Trim()
+                    ' Only the first 24 characters of XTXTFT are kept as the department name.
+                    a.AvdelingsNavn = dr("XTXTFT").ToString().Substring(0, 24).Trim()
+                    la.Add(a)
+                End While
+                dr.Close()
+                dr = Nothing
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
         Conn.Close()
 
     End Sub
@@ -95,24 +101,31 @@ Public Class RedigerPerson
             Exit Sub
         End If
 
-        Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
-            cmd.Connection = Conn
-            cmd.CommandText = "update " & Lib_Tid & ".DTIA001 set anvnft=?, aavdft=?, apnrft=? where aansft=" & Me.MonstringsPerson.MonstreAnsattnr
-            cmd.Parameters.AddWithValue("anvnft", tbNavn.Text)
-            cmd.Parameters.AddWithValue("aavdft", avdnrDB)
-            cmd.Parameters.AddWithValue("apnrft", tbPersonnr.Text)
-            cmd.ExecuteNonQuery()
-            ' Placeholders are positional, so the first statement's parameters must be cleared
-            ' before the second statement is bound.
-            cmd.Parameters.Clear()
-            cmd.CommandText = "update " & Lib_Tid & ".DTIO001 set onvnft=? where oaonft=?"
-            cmd.Parameters.AddWithValue("onvnft", tbNavn.Text)
-            cmd.Parameters.AddWithValue("oaonft", Me.MonstringsPerson.MonstreOrdrenr)
-            cmd.ExecuteNonQuery()
-            ' The in-memory person changes only after both updates have run without an exception.
-            Me.MonstringsPerson.Navn = tbNavn.Text
-            Me.MonstringsPerson.Fodselsnummer = tbPersonnr.Text
-        End Using
+        Try
+            Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
+                cmd.Connection = Conn
+                cmd.CommandText = "update " & Lib_Tid & ".DTIA001 set anvnft=?, aavdft=?, apnrft=? where aansft=" & Me.MonstringsPerson.MonstreAnsattnr
+                cmd.Parameters.AddWithValue("anvnft", tbNavn.Text)
+                cmd.Parameters.AddWithValue("aavdft", avdnrDB)
+                cmd.Parameters.AddWithValue("apnrft", tbPersonnr.Text)
+                cmd.ExecuteNonQuery()
+                ' Placeholders are positional, so the first statement's parameters must be cleared
+                ' before the second statement is bound.
+                cmd.Parameters.Clear()
+                cmd.CommandText = "update " & Lib_Tid & ".DTIO001 set onvnft=? where oaonft=?"
+                cmd.Parameters.AddWithValue("onvnft", tbNavn.Text)
+                cmd.Parameters.AddWithValue("oaonft", Me.MonstringsPerson.MonstreOrdrenr)
+                cmd.ExecuteNonQuery()
+                ' The in-memory person changes only after both updates have run without an exception.
+                Me.MonstringsPerson.Navn = tbNavn.Text
+                Me.MonstringsPerson.Fodselsnummer = tbPersonnr.Text
+                Me.MonstringsPerson.Avdeling = avdnrDB
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Endringer ble ikke utført.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
         Conn.Close()
         ' Setting DialogResult closes the dialog and reports the change to the caller.
         Me.DialogResult = True
@@ -138,51 +151,63 @@ Public Class RedigerPerson
             Exit Sub
         End If
 
-        Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
-            cmd.Connection = Conn
-            cmd.CommandText = "call dP_Autos.dtp2401r(?,?,?,?,?,?,?,?,?)"
-            Dim ap1 As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
-            ap1.Direction = ParameterDirection.InputOutput
-            ap1.Value = Me.MonstringsPerson.MonstreAnsattnr
-            Dim ap2 As New iDB2Parameter("navn", iDB2DbType.iDB2Char)
-            ap2.Direction = ParameterDirection.InputOutput
-            ap2.Value = ""
-            Dim ap3 As New iDB2Parameter("avdeling", iDB2DbType.iDB2Char)
-            ap3.Direction = ParameterDirection.InputOutput
-            ap3.Value = ""
-            Dim ap4 As New iDB2Parameter("statuskode", iDB2DbType.iDB2Char)
-            ap4.Direction = ParameterDirection.InputOutput
-            ap4.Value = ""
-            Dim ap5 As New iDB2Parameter("monansnr", iDB2DbType.iDB2Char)
-            ap5.Direction = ParameterDirection.InputOutput
-            ap5.Value = ""
-            Dim ap6 As New iDB2Parameter("mononr", iDB2DbType.iDB2Char)
-            ap6.Direction = ParameterDirection.InputOutput
-            ap6.Value = ""
-            Dim ap7 As New iDB2Parameter("monjt", iDB2DbType.iDB2Char)
-            ap7.Direction = ParameterDirection.InputOutput
-            ap7.Value = ""
-            Dim ap8 As New iDB2Parameter("monpnr", iDB2DbType.iDB2Char)
-            ap8.Direction = ParameterDirection.InputOutput
-            ap8.Value = ""
-            Dim ap9 As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
-            ap9.Direction = ParameterDirection.InputOutput
-            ap9.Value = "23"
-            ' The procedure binds by position, so the order of these Add calls must match its nine
-            ' parameters.
-            With cmd.Parameters
-                .Add(ap1)
-                .Add(ap2)
-                .Add(ap3)
-                .Add(ap4)
-                .Add(ap5)
-                .Add(ap6)
-                .Add(ap7)
-                .Add(ap8)
-                .Add(ap9)
-            End With
-            cmd.ExecuteNonQuery()
-        End Using
+        Try
+            Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
+                cmd.Connection = Conn
+                cmd.CommandText = "call dP_Autos.dtp2401r(?,?,?,?,?,?,?,?,?)"
+                Dim ap1 As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
+                ap1.Direction = ParameterDirection.InputOutput
+                ap1.Value = Me.MonstringsPerson.MonstreAnsattnr
+                Dim ap2 As New iDB2Parameter("navn", iDB2DbType.iDB2Char)
+                ap2.Direction = ParameterDirection.InputOutput
+                ap2.Value = ""
+                Dim ap3 As New iDB2Parameter("avdeling", iDB2DbType.iDB2Char)
+                ap3.Direction = ParameterDirection.InputOutput
+                ap3.Value = ""
+                Dim ap4 As New iDB2Parameter("statuskode", iDB2DbType.iDB2Char)
+                ap4.Direction = ParameterDirection.InputOutput
+                ap4.Value = ""
+                Dim ap5 As New iDB2Parameter("monansnr", iDB2DbType.iDB2Char)
+                ap5.Direction = ParameterDirection.InputOutput
+                ap5.Value = ""
+                Dim ap6 As New iDB2Parameter("mononr", iDB2DbType.iDB2Char)
+                ap6.Direction = ParameterDirection.InputOutput
+                ap6.Value = ""
+                Dim ap7 As New iDB2Parameter("monjt", iDB2DbType.iDB2Char)
+                ap7.Direction = ParameterDirection.InputOutput
+                ap7.Value = ""
+                Dim ap8 As New iDB2Parameter("monpnr", iDB2DbType.iDB2Char)
+                ap8.Direction = ParameterDirection.InputOutput
+                ap8.Value = ""
+                Dim ap9 As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
+                ap9.Direction = ParameterDirection.InputOutput
+                ap9.Value = "23"
+                ' The procedure binds by position, so the order of these Add calls must match its nine
+                ' parameters.
+                With cmd.Parameters
+                    .Add(ap1)
+                    .Add(ap2)
+                    .Add(ap3)
+                    .Add(ap4)
+                    .Add(ap5)
+                    .Add(ap6)
+                    .Add(ap7)
+                    .Add(ap8)
+                    .Add(ap9)
+                End With
+                cmd.ExecuteNonQuery()
+                ' The last parameter comes back holding the result code, "00" when the person was removed.
+                If ap9.Value.ToString.Trim <> "00" Then
+                    Conn.Close()
+                    MsgBox("Sletting kan ikke utføres.", MsgBoxStyle.Exclamation, "Feil")
+                    Exit Sub
+                End If
+            End Using
+        Catch ex As Exception
+            Conn.Close()
+            MsgBox("Feil ved tilkobling til server. Sletting kan ikke utføres.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
         Conn.Close()
         Me.DialogResult = True
     End Sub
