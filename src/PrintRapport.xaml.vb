@@ -196,10 +196,14 @@ Public Class PrintRapport
                 Dim col2 As New TableColumn
                 Dim col3 As New TableColumn
                 Dim col4 As New TableColumn
+                Dim col5 As New TableColumn
+                Dim col6 As New TableColumn
                 table.Columns.Add(col1)
                 table.Columns.Add(col2)
                 table.Columns.Add(col3)
                 table.Columns.Add(col4)
+                table.Columns.Add(col5)
+                table.Columns.Add(col6)
             Else
                 Dim col1 As New TableColumn With {.Width = New GridLength(200)}
                 Dim col2 As New TableColumn
@@ -395,7 +399,7 @@ Public Class PrintRapport
         PrintMonstringsRapport(True)
     End Sub
 
-    Private Sub EksporterTilCsv(savepath As String)
+    Private Function EksporterTilCsv(savepath As String) As Boolean
         Dim visVanlig As Boolean = CbVisVanlig.IsChecked
         Dim visUteJobb As Boolean = CbVisUteJobb.IsChecked
         Dim visUtePrivat As Boolean = CbVisUtePrivat.IsChecked
@@ -429,7 +433,7 @@ Public Class PrintRapport
         Catch ex As Exception
             MsgBox("Kommunikasjonsfeil oppstod. Prøv igjen litt senere. " & ex.ToString)
             Connection.Conn.Close()
-            Return
+            Return False
         End Try
 
         ' Empty pickers fall back to fifty years back through today. The round trip through
@@ -713,8 +717,8 @@ Public Class PrintRapport
 
         Connection.Conn.Close()
 
-
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
     ''' Builds one block per employee: a heading, a detail or summary header, one row per stamping,
@@ -890,7 +894,7 @@ Public Class PrintRapport
                 ' after a page break, so the totals keep running across continuation pages.
                 If forrige <> ansnr Or smallpage = True Then
                     'Summeringsknæsj
-                    If Not forrige = "" AndAlso smallpage = False Then
+                    If Not forrige = "" AndAlso forrige <> ansnr Then
 
                         Dim tr3 As New TableRow
                         tbody.Rows.Add(tr3)
@@ -1156,7 +1160,7 @@ Public Class PrintRapport
                     ' Cells with ColumnSpan 3 cover the date, from and to columns.
                     Dim table As New Table
                     table.Margin = New Thickness(10, 20, 10, 10)
-                    table.BreakPageBefore = True
+                    table.BreakPageBefore = False
                     Dim pg As New Paragraph
 
                     ' The first block starts on the first page. Later blocks force a page break
@@ -1347,10 +1351,10 @@ Public Class PrintRapport
 
                 forrige = ansnr
                 forrigeNavn = navn
-                ' datoer counts rows in the current table, starting at 1. The 64th row brings it
-                ' to 65, which closes the table with a "(fortsetter neste side)" line. The next
-                ' row then opens a new table for the same employee.
-                datoer += 1
+                ' datoer counts the printed rows in the current table, starting at 1. The 64th row
+                ' brings it to 65, which closes the table with a "(fortsetter neste side)" line. The
+                ' next row then opens a new table for the same employee.
+                If RbDetalje.IsChecked Then datoer += 1
 
                 If datoer = 65 Then
                     smallpage = True
@@ -1696,10 +1700,9 @@ Public Class PrintRapport
                 If til_dt.Hour = 0 And til_dt.Minute = 0 Then
                     til_dt = til_dt.AddDays(1)
                 End If
-                ' Both comparisons are strict, so the minute exactly on the period start is not
-                ' counted. Example: start 07:00, 60 minutes, period 07:00–08:00 checks 07:00…07:59
-                ' and counts 59.
-                If mønsterTid > fra_dt AndAlso mønsterTid < til_dt Then
+                ' The minute on the period start counts and the one on its end does not. Example:
+                ' start 07:00, 60 minutes, period 07:00–08:00 checks 07:00…07:59 and counts 60.
+                If mønsterTid >= fra_dt AndAlso mønsterTid < til_dt Then
                     minutter += 1
                 End If
                 mønsterTid = start.AddMinutes(i)
@@ -1900,9 +1903,10 @@ Public Class PrintRapport
         Dim result? As Boolean = dlg.ShowDialog()
 
         If result = True Then
-            EksporterTilCsv(dlg.FileName)
             ' Opens the saved file with whatever program is registered for .csv files.
-            System.Diagnostics.Process.Start(dlg.FileName)
+            If EksporterTilCsv(dlg.FileName) Then
+                System.Diagnostics.Process.Start(dlg.FileName)
+            End If
         End If
 
     End Sub
