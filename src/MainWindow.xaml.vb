@@ -73,8 +73,8 @@ Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Runs on the worker thread. Dots are stripped and both versions are compared as integers, so
-    ''' "2.1.4" becomes 214. Any download or parse failure is swallowed and leaves no notice.
+    ''' Runs on the worker thread. Both versions are compared part by part, so "2.0" is newer than
+    ''' "1.5.6". Any download or parse failure is swallowed and leaves no notice.
     ''' </summary>
     Private Sub SjekkOppdatering(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles worker.DoWork
 
@@ -85,7 +85,7 @@ Public Class MainWindow
                 sWeb = wClient.DownloadString("http://updates.example/tidreg/nyesteversjon.txt")
 
                 If sWeb.Trim <> "" Then
-                    If CInt(sWeb.Replace(".", "")) > CInt(My.Settings.InstallertVersjon.Replace(".", "")) Then
+                    If New Version(sWeb.Trim) > New Version(My.Settings.InstallertVersjon) Then
                         OppdateringFinnes = True
                     End If
 

@@ -35,7 +35,13 @@ Class Settings
             IO.Directory.CreateDirectory("C:\LordeVanSharedFiles\Update")
         End If
 
-        Client.DownloadFile("http://downloads.example/tidreg/Talnelia.msi", "C:\LordeVanSharedFiles\Update\TalneLia.msi")
+        Try
+            Client.DownloadFile("http://downloads.example/tidreg/Talnelia.msi", "C:\LordeVanSharedFiles\Update\TalneLia.msi")
+        Catch ex As Exception
+            Client.Dispose()
+            MsgBox("Nedlasting av ny versjon feilet. Prøv igjen litt senere.", MsgBoxStyle.Exclamation, "Feil")
+            Exit Sub
+        End Try
 
         MsgBox("Trykk OK for å starte installasjon av ny versjon. Etter installasjonen er ferdig må programmet startes på nytt.")
         Client.Dispose()

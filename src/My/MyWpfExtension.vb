@@ -454,8 +454,13 @@ Namespace My
                     ' Hashtable.Add throws ArgumentException if the key is already present.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
                     ' The new window is returned but not stored here. The calling property getter
-                    ' assigns it to its field.
-                    Return New T()
+                    ' assigns it to its field. The mark comes off when the constructor returns or
+                    ' throws, so the window can be built again after it is set to Nothing.
+                    Try
+                        Return New T()
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return Instance
                 End If
