@@ -153,32 +153,32 @@ Public Class Mer
                 ' code.
                 comm.CommandText = "call dP_Autos.dtp2681r(?,?,?)"
 
-                Dim par1 As New iDB2Parameter("avdnr", iDB2DbType.iDB2Char)
-                par1.Direction = ParameterDirection.InputOutput
-                par1.Value = avdelingsnr
+                Dim avdnr As New iDB2Parameter("avdnr", iDB2DbType.iDB2Char)
+                avdnr.Direction = ParameterDirection.InputOutput
+                avdnr.Value = avdelingsnr
 
-                Dim par2 As New iDB2Parameter("avdnavn", iDB2DbType.iDB2Char)
-                par2.Direction = ParameterDirection.InputOutput
-                par2.Value = avdelingsnavn
+                Dim avdnavn As New iDB2Parameter("avdnavn", iDB2DbType.iDB2Char)
+                avdnavn.Direction = ParameterDirection.InputOutput
+                avdnavn.Value = avdelingsnavn
 
-                Dim par3 As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
-                par3.Direction = ParameterDirection.InputOutput
-                par3.Value = "22"
+                Dim returKode As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
+                returKode.Direction = ParameterDirection.InputOutput
+                returKode.Value = "22"
 
                 With comm.Parameters
-                    .Add(par1)
-                    .Add(par2)
-                    .Add(par3)
+                    .Add(avdnr)
+                    .Add(avdnavn)
+                    .Add(returKode)
                 End With
                 comm.ExecuteNonQuery()
                 ' iDB2Char values are fixed-length, so the code is trimmed before it is compared with
                 ' two-character literals.
-                Dim returverdi As String = par3.Value.ToString.Trim
+                Dim returverdi As String = returKode.Value.ToString.Trim
 
                 If returverdi = "00" Then
                     ' On "00" the number returned in avdnr is used, not the one typed in. Any code
                     ' other than 00, 50, 61 or 62 yields "" with no message.
-                    NyAvdeling = par1.Value.ToString.Trim
+                    NyAvdeling = avdnr.Value.ToString.Trim
                 ElseIf returverdi = "50" Then
                     NyAvdeling = ""
                     MsgBox("Avdelingsnr. er allerede i bruk", MsgBoxStyle.Information, "Feil i avdelingsnr.")
@@ -428,26 +428,26 @@ Public Class Mer
                 comm.Connection = Conn
                 comm.CommandText = "call dP_Autos.dtp2681r(?,?,?)"
 
-                Dim par1 As New iDB2Parameter("avdnr", iDB2DbType.iDB2Char)
-                par1.Direction = ParameterDirection.InputOutput
-                par1.Value = avd.AvdelingsNr
+                Dim avdnr As New iDB2Parameter("avdnr", iDB2DbType.iDB2Char)
+                avdnr.Direction = ParameterDirection.InputOutput
+                avdnr.Value = avd.AvdelingsNr
 
-                Dim par2 As New iDB2Parameter("avdnavn", iDB2DbType.iDB2Char)
-                par2.Direction = ParameterDirection.InputOutput
-                par2.Value = avd.AvdelingsNavn
+                Dim avdnavn As New iDB2Parameter("avdnavn", iDB2DbType.iDB2Char)
+                avdnavn.Direction = ParameterDirection.InputOutput
+                avdnavn.Value = avd.AvdelingsNavn
 
-                Dim par3 As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
-                par3.Direction = ParameterDirection.InputOutput
-                par3.Value = "23"
+                Dim returKode As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
+                returKode.Direction = ParameterDirection.InputOutput
+                returKode.Value = "23"
 
                 With comm.Parameters
-                    .Add(par1)
-                    .Add(par2)
-                    .Add(par3)
+                    .Add(avdnr)
+                    .Add(avdnavn)
+                    .Add(returKode)
                 End With
                 comm.ExecuteNonQuery()
                 ' The department is removed only when the result code comes back "00".
-                SlettAvdeling = par3.Value.ToString.Trim = "00"
+                SlettAvdeling = returKode.Value.ToString.Trim = "00"
             End Using
         Catch ex As Exception
             Conn.Close()

@@ -155,49 +155,49 @@ Public Class RedigerPerson
             Using cmd As New IBM.Data.DB2.iSeries.iDB2Command
                 cmd.Connection = Conn
                 cmd.CommandText = "call dP_Autos.dtp2401r(?,?,?,?,?,?,?,?,?)"
-                Dim ap1 As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
-                ap1.Direction = ParameterDirection.InputOutput
-                ap1.Value = Me.MonstringsPerson.MonstreAnsattnr
-                Dim ap2 As New iDB2Parameter("navn", iDB2DbType.iDB2Char)
-                ap2.Direction = ParameterDirection.InputOutput
-                ap2.Value = ""
-                Dim ap3 As New iDB2Parameter("avdeling", iDB2DbType.iDB2Char)
-                ap3.Direction = ParameterDirection.InputOutput
-                ap3.Value = ""
-                Dim ap4 As New iDB2Parameter("statuskode", iDB2DbType.iDB2Char)
-                ap4.Direction = ParameterDirection.InputOutput
-                ap4.Value = ""
-                Dim ap5 As New iDB2Parameter("monansnr", iDB2DbType.iDB2Char)
-                ap5.Direction = ParameterDirection.InputOutput
-                ap5.Value = ""
-                Dim ap6 As New iDB2Parameter("mononr", iDB2DbType.iDB2Char)
-                ap6.Direction = ParameterDirection.InputOutput
-                ap6.Value = ""
-                Dim ap7 As New iDB2Parameter("monjt", iDB2DbType.iDB2Char)
-                ap7.Direction = ParameterDirection.InputOutput
-                ap7.Value = ""
-                Dim ap8 As New iDB2Parameter("monpnr", iDB2DbType.iDB2Char)
-                ap8.Direction = ParameterDirection.InputOutput
-                ap8.Value = ""
-                Dim ap9 As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
-                ap9.Direction = ParameterDirection.InputOutput
-                ap9.Value = "23"
+                Dim ansattnr As New iDB2Parameter("ansattnr", iDB2DbType.iDB2Char)
+                ansattnr.Direction = ParameterDirection.InputOutput
+                ansattnr.Value = Me.MonstringsPerson.MonstreAnsattnr
+                Dim navn As New iDB2Parameter("navn", iDB2DbType.iDB2Char)
+                navn.Direction = ParameterDirection.InputOutput
+                navn.Value = ""
+                Dim avdeling As New iDB2Parameter("avdeling", iDB2DbType.iDB2Char)
+                avdeling.Direction = ParameterDirection.InputOutput
+                avdeling.Value = ""
+                Dim statuskode As New iDB2Parameter("statuskode", iDB2DbType.iDB2Char)
+                statuskode.Direction = ParameterDirection.InputOutput
+                statuskode.Value = ""
+                Dim monansnr As New iDB2Parameter("monansnr", iDB2DbType.iDB2Char)
+                monansnr.Direction = ParameterDirection.InputOutput
+                monansnr.Value = ""
+                Dim mononr As New iDB2Parameter("mononr", iDB2DbType.iDB2Char)
+                mononr.Direction = ParameterDirection.InputOutput
+                mononr.Value = ""
+                Dim monjt As New iDB2Parameter("monjt", iDB2DbType.iDB2Char)
+                monjt.Direction = ParameterDirection.InputOutput
+                monjt.Value = ""
+                Dim monpnr As New iDB2Parameter("monpnr", iDB2DbType.iDB2Char)
+                monpnr.Direction = ParameterDirection.InputOutput
+                monpnr.Value = ""
+                Dim returKode As New iDB2Parameter("returkode", iDB2DbType.iDB2Char)
+                returKode.Direction = ParameterDirection.InputOutput
+                returKode.Value = "23"
                 ' The procedure binds by position, so the order of these Add calls must match its nine
                 ' parameters.
                 With cmd.Parameters
-                    .Add(ap1)
-                    .Add(ap2)
-                    .Add(ap3)
-                    .Add(ap4)
-                    .Add(ap5)
-                    .Add(ap6)
-                    .Add(ap7)
-                    .Add(ap8)
-                    .Add(ap9)
+                    .Add(ansattnr)
+                    .Add(navn)
+                    .Add(avdeling)
+                    .Add(statuskode)
+                    .Add(monansnr)
+                    .Add(mononr)
+                    .Add(monjt)
+                    .Add(monpnr)
+                    .Add(returKode)
                 End With
                 cmd.ExecuteNonQuery()
                 ' The last parameter comes back holding the result code, "00" when the person was removed.
-                If ap9.Value.ToString.Trim <> "00" Then
+                If returKode.Value.ToString.Trim <> "00" Then
                     Conn.Close()
                     MsgBox("Sletting kan ikke utføres.", MsgBoxStyle.Exclamation, "Feil")
                     Exit Sub
