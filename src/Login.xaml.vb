@@ -4,7 +4,7 @@ Imports System.Windows.Media.Animation
 
 Partial Public Class LogIn
    Inherits Page
-   Public Event LogInOk(ByVal server As String, ByVal bruke As String, ByVal passord As String)
+   Public Event LogInOk(ByVal server As String, ByVal bruker As String, ByVal passord As String)
    Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Button2.Click
       Application.Current.Shutdown()
    End Sub

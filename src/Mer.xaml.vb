@@ -462,12 +462,12 @@ Public Class Mer
         Dim selected As Arbeidsperiode = DgPerioder.SelectedItem
         If selected Is Nothing Then Exit Sub
         If MsgBox("Vil du slette periode " + selected.Tittel + "?", MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then
-            If Not SlettPeriod(selected) Then Exit Sub
+            If Not SlettPeriode(selected) Then Exit Sub
             lp.Remove(selected)
         End If
     End Sub
 
-    Private Function SlettPeriod(per As Arbeidsperiode) As Boolean
+    Private Function SlettPeriode(per As Arbeidsperiode) As Boolean
         Try
             Conn.Open()
         Catch ex As Exception

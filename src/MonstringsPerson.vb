@@ -20,7 +20,7 @@ Public Class MonstringsPerson
     ''' These hold WPF controls, which may only be touched from the thread that created them.
     ''' </summary>
     Private _btnHobby As Button
-    Private _lblHobbyStats As Label
+    Private _lblHobbyStatus As Label
 
 
     ''' <summary>
@@ -48,10 +48,10 @@ Public Class MonstringsPerson
 
     Public Property LblHobbyStatus As Label
         Get
-            Return _lblHobbyStats
+            Return _lblHobbyStatus
         End Get
         Set(value As Label)
-            _lblHobbyStats = value
+            _lblHobbyStatus = value
         End Set
     End Property
 
