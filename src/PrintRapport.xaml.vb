@@ -1294,12 +1294,9 @@ Public Class PrintRapport
                 Dim dato As DateTime = New DateTime(d.Year, d.Month, d.Day, k.Hour, k.Minute, k.Second)
                 Dim dto As DateTime = New DateTime(u.Year, u.Month, u.Day, kt.Hour, kt.Minute, kt.Second)
 
-                Dim nat As DateTime = New DateTime(d.Year, d.Month, d.Day, k.Hour, k.Minute, k.Second)
-                Dim nutd As DateTime = New DateTime(u.Year, u.Month, u.Day, kt.Hour, kt.Minute, kt.Second)
-
                 ' Period minutes are added per stamping and read only in the summary, after
                 ' KalkulerSummering.
-                SummerPerioder(CType(nat, DateTime), CInt(minutter))
+                SummerPerioder(dato, CInt(minutter))
 
                 Dim tpeS As Integer = CInt(minutter)
 
