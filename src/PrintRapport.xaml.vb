@@ -937,11 +937,11 @@ Public Class PrintRapport
 
                         ' Splits the Normaltid minutes into hours and minutes. Math.Floor rounds
                         ' toward negative infinity, so −30 minutes gives −1 hours and 30 minutes.
-                        Dim phel2 As Integer = Math.Floor(tmp2 / 60)
-                        Dim phel As Integer = phel2 * 60
+                        Dim phel As Integer = Math.Floor(tmp2 / 60)
+                        Dim phel2 As Integer = phel * 60
                         Dim resp As Integer = 0
-                        If phel < tmp2 Then
-                            resp = tmp2 - phel
+                        If phel2 < tmp2 Then
+                            resp = tmp2 - phel2
                         End If
 
                         Dim trNormal As New TableRow
@@ -956,7 +956,7 @@ Public Class PrintRapport
                         tc.BorderBrush = Brushes.DimGray
                         trNormal.Cells.Add(tc)
 
-                        Dim tc2 As New TableCell(New Paragraph(New Run(phel2)))
+                        Dim tc2 As New TableCell(New Paragraph(New Run(phel)))
 
                         tc2.Background = Brushes.White
                         tc2.BorderThickness = New Thickness(0, 0, 0, 1)
@@ -1007,10 +1007,10 @@ Public Class PrintRapport
                             sto.BorderThickness = New Thickness(0, 0, 0, 1)
                             sto.BorderBrush = Brushes.DimGray
 
-                            Dim tpd As Integer = (periode.SummerTimer * 60) + periode.SummerMinutter
-                            Dim dunp As Decimal = Math.Round(tpd / 60, 2)
+                            Dim tp As Integer = (periode.SummerTimer * 60) + periode.SummerMinutter
+                            Dim dp As Decimal = Math.Round(tp / 60, 2)
 
-                            Dim suD As New TableCell(New Paragraph(New Run(dunp)))
+                            Dim suD As New TableCell(New Paragraph(New Run(dp)))
 
                             suD.Background = Brushes.White
                             suD.BorderThickness = New Thickness(0, 0, 0, 1)
@@ -1027,16 +1027,16 @@ Public Class PrintRapport
 
                             ' The Sum line adds the rounded decimal values, so like the CSV it can
                             ' differ from total/60 in the last decimal.
-                            samlet += dunp
+                            samlet += dp
                             samlet2 += periode.SummerMinutter
 
                         Next
 
-                        Dim tHlo As Integer = Math.Floor(timerTotMønster / 60)
-                        Dim tHlo2 As Integer = tHlo * 60
-                        Dim smT As Integer = 0
-                        If tHlo2 < timerTotMønster Then
-                            smT = timerTotMønster - tHlo2
+                        Dim hrsDone As Integer = Math.Floor(timerTotMønster / 60)
+                        Dim hrsDoneNeg As Integer = hrsDone * 60
+                        Dim restMins As Integer = 0
+                        If hrsDoneNeg < timerTotMønster Then
+                            restMins = timerTotMønster - hrsDoneNeg
                         End If
 
                         Dim tr4 As New TableRow
@@ -1050,12 +1050,12 @@ Public Class PrintRapport
                         t4.BorderBrush = Brushes.DimGray
                         tr4.Cells.Add(t4)
 
-                        Dim t5 As New TableCell(New Paragraph(New Run(tHlo)))
+                        Dim t5 As New TableCell(New Paragraph(New Run(hrsDone)))
                         t5.Background = Brushes.White
                         t5.BorderThickness = New Thickness(0, 0, 0, 1)
                         t5.BorderBrush = Brushes.DimGray
 
-                        Dim t6 As New TableCell(New Paragraph(New Run(smT)))
+                        Dim t6 As New TableCell(New Paragraph(New Run(restMins)))
                         t6.Background = Brushes.White
                         t6.BorderThickness = New Thickness(0, 0, 0, 1)
                         t6.BorderBrush = Brushes.DimGray
@@ -1298,17 +1298,17 @@ Public Class PrintRapport
                 ' KalkulerSummering.
                 SummerPerioder(dato, CInt(minutter))
 
-                Dim tpeS As Integer = CInt(minutter)
+                Dim stempletMinutter As Integer = CInt(minutter)
 
-                timerTotMønster += tpeS
-                Dim thele As Integer = Math.Floor(tpeS / 60)
-                Dim ththrm As Integer = thele * 60
-                Dim mdind As Integer = 0
-                If ththrm < tpeS Then
-                    mdind = tpeS - ththrm
+                timerTotMønster += stempletMinutter
+                Dim timerHeltall As Integer = Math.Floor(stempletMinutter / 60)
+                Dim minutter2 As Integer = timerHeltall * 60
+                Dim resminutter As Integer = 0
+                If minutter2 < stempletMinutter Then
+                    resminutter = stempletMinutter - minutter2
                 End If
 
-                Dim desen As Decimal = Math.Round(CInt(minutter) / 60, 2)
+                Dim timerDesimal As Decimal = Math.Round(CInt(minutter) / 60, 2)
 
 
                 If RbDetalje.IsChecked Then
@@ -1319,18 +1319,18 @@ Public Class PrintRapport
                     r1.Cells.Add(New TableCell(New Paragraph(New Run(k))))
                     r1.Cells.Add(New TableCell(New Paragraph(New Run(kt))))
                     ' Zero hours or zero minutes are printed as a blank cell.
-                    If thele = 0 Then
+                    If timerHeltall = 0 Then
                         r1.Cells.Add(New TableCell(New Paragraph(New Run(" "))))
                     Else
-                        r1.Cells.Add(New TableCell(New Paragraph(New Run(thele.ToString))))
+                        r1.Cells.Add(New TableCell(New Paragraph(New Run(timerHeltall.ToString))))
                     End If
-                    If mdind = 0 Then
+                    If resminutter = 0 Then
                         r1.Cells.Add(New TableCell(New Paragraph(New Run(" "))))
                     Else
-                        r1.Cells.Add(New TableCell(New Paragraph(New Run(mdind.ToString))))
+                        r1.Cells.Add(New TableCell(New Paragraph(New Run(resminutter.ToString))))
                     End If
 
-                    r1.Cells.Add(New TableCell(New Paragraph(New Run(desen))))
+                    r1.Cells.Add(New TableCell(New Paragraph(New Run(timerDesimal))))
 
                     Dim jbt As String = myReader("jobbtype").ToString.Trim
                     Select Case jbt
