@@ -308,27 +308,27 @@ Public Class Mer
 
         ' OK - sjekker ferdig
         Dim harEn As Boolean = False
-        Dim fratim As String = tbFraTime.Text
-        If fratim.Length = 1 Then fratim = "0" + fratim
-        Dim fratimm As String = TbFraMinutt.Text
-        If fratimm.Length = 1 Then fratimm = "0" + fratimm
-        Dim tiltim As String = TbTilTime.Text
-        If tiltim.Length = 1 Then tiltim = "0" + tiltim
-        Dim tiltimm As String = TbTilMinutt.Text
-        If tiltimm.Length = 1 Then tiltimm = "0" + tiltimm
+        Dim fraTime As String = tbFraTime.Text
+        If fraTime.Length = 1 Then fraTime = "0" + fraTime
+        Dim fraMinutt As String = TbFraMinutt.Text
+        If fraMinutt.Length = 1 Then fraMinutt = "0" + fraMinutt
+        Dim tilTime As String = TbTilTime.Text
+        If tilTime.Length = 1 Then tilTime = "0" + tilTime
+        Dim tilMinutt As String = TbTilMinutt.Text
+        If tilMinutt.Length = 1 Then tilMinutt = "0" + tilMinutt
 
         ' The range check runs on the padded strings, after the ordering check. Hours must be 0-23
         ' and minutes 0-59.
-        If Not IsNumeric(fratim) Or Not IsNumeric(fratimm) Or Not IsNumeric(tiltim) Or Not IsNumeric(tiltimm) _
-            Or CInt(fratim) > 23 Or CInt(fratim) < 0 Or CInt(fratimm) > 59 Or CInt(fratimm) < 0 _
-            Or CInt(tiltim) > 23 Or CInt(tiltim) < 0 Or CInt(tiltimm) > 59 Or CInt(tiltimm) < 0 Then
+        If Not IsNumeric(fraTime) Or Not IsNumeric(fraMinutt) Or Not IsNumeric(tilTime) Or Not IsNumeric(tilMinutt) _
+            Or CInt(fraTime) > 23 Or CInt(fraTime) < 0 Or CInt(fraMinutt) > 59 Or CInt(fraMinutt) < 0 _
+            Or CInt(tilTime) > 23 Or CInt(tilTime) < 0 Or CInt(tilMinutt) > 59 Or CInt(tilMinutt) < 0 Then
             MsgBox("Angi et gyldig tidspunkt.", MsgBoxStyle.Information, "Feil i tidspunkt")
             Return False
         End If
 
         ' Values are stored as "HH:mm" text. For example, 7 and 5 become "07:05".
-        Dim fklft As String = fratim + ":" + fratimm
-        Dim tklft As String = tiltim + ":" + tiltimm
+        Dim fklft As String = fraTime + ":" + fraMinutt
+        Dim tklft As String = tilTime + ":" + tilMinutt
 
         ' Must run before Conn.Open below, because SuggestNewPeriodeKey opens and closes the same
         ' shared Conn itself.
